@@ -68,7 +68,7 @@ Public Class Ribbon1
     End Sub
 
     Public Sub DeleteTempFile()
-        Dim folderPath As String = Path.GetDirectoryName(HtmlFileName)
+        Dim folderPath As String = HtmlDirectory
         Try
             If Directory.Exists(folderPath) Then
                 ' Only files directly in the folder are removed. The first failure ends the loop,

@@ -77,7 +77,7 @@ Module Whtml
             End If
 
             If Len(Video) > 0 Then
-                If InStr("MP4/WMV/AVI/MOV", Video) > 0 Then
+                If InStr("MP4/WMV/AVI/MOV", UCase(Mid(Video, InStrRev(Video, ".") + 1))) > 0 Then
                     writer.WriteLine($"<video  controls> <source src='{DataDir}multimedia\{Video}' type='video/mp4'><br />")
                     writer.WriteLine("浏览器不支持字典视频播放。</video>")
                 End If
@@ -172,7 +172,7 @@ Module Whtml
         Dim rstr As String
         For arg = 0 To byteArray.Count - 1 Step 2
             If (Hex) Then
-                destination &= $"{byteArray(arg + 1).ToString("x")}{byteArray(arg).ToString("x")};"
+                destination &= $"{byteArray(arg + 1).ToString("x2")}{byteArray(arg).ToString("x2")};"
             Else
                 destination &= "&#" & byteArray(arg + 1) * 256 + byteArray(arg) & ";"
             End If
