@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Microsoft.Office.Tools
 
 Public Module Common
@@ -32,14 +31,12 @@ Public Module Common
             Case "pydic.txt" : dic = PYZiDian
             Case Else : Return False
         End Select
-        Dim stream As Stream = GetType(Common).Assembly.GetManifestResourceStream(name)
-        If stream Is Nothing Then Return False
-        Using reader As New StreamReader(stream)
-            Do While reader.Peek() >= 0
-                Dim parts As String() = UnicodeToStr(reader.ReadLine()).Split(New Char() {vbTab}, 2)
-                If parts.Length = 2 Then dic(parts(0)) = parts(1)
-            Loop
-        End Using
+        Dim text As String = Ribbon1.GetResourceText(name)
+        If text Is Nothing Then Return False
+        For Each line As String In UnicodeToStr(text).Split(New Char() {vbCr, vbLf})
+            Dim parts As String() = line.Split(New Char() {vbTab}, 2)
+            If parts.Length = 2 Then dic(parts(0)) = parts(1)
+        Next
         Return True
     End Function
 

@@ -125,7 +125,7 @@ Public Class Ribbon1
         Me.ribbon = ribbonUI
     End Sub
 
-    Private Shared Function GetResourceText(ByVal resourceName As String) As String
+    Friend Shared Function GetResourceText(ByVal resourceName As String) As String
         Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
         Dim resourceNames() As String = asm.GetManifestResourceNames()
         Dim i As Int32
