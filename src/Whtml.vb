@@ -145,7 +145,7 @@ Module Whtml
                     s1 += 6
                 End If
                 Dim s2 = InStr(Video, "?")
-                If s2 > 0 Then
+                If s1 > 0 AndAlso s2 > s1 Then
                     bvid = Mid(Video, s1, s2 - s1)
                 End If
                 If bvid <> "" Then
