@@ -90,26 +90,26 @@ Module Whtml
                 writer.WriteLine($"备注：{BeiZhu} <br />")
             End If
 
-            writer.WriteLine($"<div class='block'>{vbCr & vbLf}<details>{vbCr & vbLf}<summary>拼音：<span style='font-family:serif;'>{PinYin}</span></summary>{vbCr & vbLf}<p>")
+            writer.WriteLine($"<div class='block'>{vbCrLf}<details>{vbCrLf}<summary>拼音：<span style='font-family:serif;'>{PinYin}</span></summary>{vbCrLf}<p>")
             writer.WriteLine($"{SamePYZi}")
             writer.WriteLine("</p></details></div>")
 
-            writer.WriteLine($"<div class='block'>{vbCr & vbLf}<details>{vbCr & vbLf}<summary>意符：{YiFu}</summary>{vbCr & vbLf}<p>")
+            writer.WriteLine($"<div class='block'>{vbCrLf}<details>{vbCrLf}<summary>意符：{YiFu}</summary>{vbCrLf}<p>")
             writer.WriteLine($"{SameYFZi}")
             writer.WriteLine("</p></details></div>")
 
 
             If Len(ShengFu) > 0 Then
-                writer.WriteLine($"<div class='block'>{vbCr & vbLf}<details>{vbCr & vbLf}<summary>声符：{ShengFu}</summary>{vbCr & vbLf}<p>")
+                writer.WriteLine($"<div class='block'>{vbCrLf}<details>{vbCrLf}<summary>声符：{ShengFu}</summary>{vbCrLf}<p>")
                 writer.WriteLine($"{SameSFZi}")
                 writer.WriteLine("</p></details></div>")
             End If
 
-            writer.WriteLine($"<div class='block'>{vbCr & vbLf}<details>{vbCr & vbLf}<summary>部件：<div class='部件'>{BuJian}</div></summary>{vbCr & vbLf}<p>")
+            writer.WriteLine($"<div class='block'>{vbCrLf}<details>{vbCrLf}<summary>部件：<div class='部件'>{BuJian}</div></summary>{vbCrLf}<p>")
             writer.WriteLine($"{SameBJZi}")
             writer.WriteLine("</p></details></div>")
 
-            writer.WriteLine($"<div class='block'>{vbCr & vbLf}<details>{vbCr & vbLf}<summary>词汇等级表</summary>{vbCr & vbLf}<p>")
+            writer.WriteLine($"<div class='block'>{vbCrLf}<details>{vbCrLf}<summary>词汇等级表</summary>{vbCrLf}<p>")
             If Len(words1) > 0 Then
                 writer.WriteLine($"一级词：{words1}<br />")
             End If
