@@ -163,18 +163,18 @@ Module Whtml
 
     ''' <summary>
     ''' Encodes each UTF-16 code unit, so a character outside the BMP gives two entries. The string
-    ''' is little-endian, so byte arg+1 is the high byte. 字 (U+5B57) is stored as 57 5B and gives
+    ''' is little-endian, so byte i+1 is the high byte. 字 (U+5B57) is stored as 57 5B and gives
     ''' "5B57", or "&amp;#23383" when Hex is False. Entries are joined by ";".
     ''' </summary>
     Public Function StrToUnicode(source As String, Optional Hex As Boolean = True) As String
         Dim byteArray As Byte() = System.Text.Encoding.Unicode.GetBytes(source)
         Dim destination As String = ""
         Dim rstr As String
-        For arg = 0 To byteArray.Count - 1 Step 2
+        For i = 0 To byteArray.Count - 1 Step 2
             If (Hex) Then
-                destination &= $"{byteArray(arg + 1).ToString("x2")}{byteArray(arg).ToString("x2")};"
+                destination &= $"{byteArray(i + 1).ToString("x2")}{byteArray(i).ToString("x2")};"
             Else
-                destination &= "&#" & byteArray(arg + 1) * 256 + byteArray(arg) & ";"
+                destination &= "&#" & byteArray(i + 1) * 256 + byteArray(i) & ";"
             End If
         Next
         rstr = destination.ToUpper
@@ -188,7 +188,7 @@ Module Whtml
         ' Only exactly four hex digits between "&#x" and ";" are converted; other entities stay as
         ' text.
         Dim r As New System.Text.RegularExpressions.Regex("&#x([0-9A-F]{4});", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Compiled)
-        Return r.Replace(source, Function(gpr) $"{Convert.ToChar(Convert.ToUInt16(gpr.Result("$1"), 16))}")
+        Return r.Replace(source, Function(match) $"{Convert.ToChar(Convert.ToUInt16(match.Result("$1"), 16))}")
     End Function
 
 
